@@ -82,16 +82,17 @@ Public Class sfZip
     Public Sub AddFile(ByVal cMainDir As String, ByVal cFileName As String, Optional ByVal bInclBaseDir As Boolean = False)
         Dim cRelativeFile As String
         Dim cDir As String
+        Dim s As String = Path.DirectorySeparatorChar
         ' Example: cMainDir "C:\Data", cFileName "c:\data\sub\a.txt" gives cDir "C:\DATA\SUB\" and
         ' relative folder "SUB\", so the entry is A.TXT under SUB.
         cDir = Path.GetDirectoryName(cFileName).ToUpper()
-        cDir += IIf(cDir.EndsWith("\"), "", "\").ToString()
-        cMainDir += IIf(cMainDir.EndsWith("\"), "", "\").ToString()
+        cDir += IIf(cDir.EndsWith(s), "", s).ToString()
+        cMainDir += IIf(cMainDir.EndsWith(s), "", s).ToString()
         ' Removes the last folder from cMainDir so that folder stays in the archive path. With
         ' "C:\Data\" it becomes "C:\", and the example above yields "DATA\SUB\".
         If bInclBaseDir Then
-            Dim aDir() = Path.GetDirectoryName(cMainDir).Split("\"c)
-            cMainDir = cMainDir.Replace(aDir.Last() + "\", "")
+            Dim aDir() = Path.GetDirectoryName(cMainDir).Split(Path.DirectorySeparatorChar)
+            cMainDir = cMainDir.Replace(aDir.Last() + s, "")
         End If
         ' String.Replace is case-sensitive, so both sides are upper-cased. A file outside cMainDir
         ' keeps its whole directory as the archive folder.
@@ -101,11 +102,13 @@ Public Class sfZip
         If Not String.IsNullOrEmpty(Password) Then
             oZip.Password = Password
         End If
-        oZip.AddFile(cFileName.ToUpper(), cRelativeFile)
+        oZip.AddFile(cFileName, cRelativeFile).FileName = cRelativeFile + Path.GetFileName(cFileName).ToUpper()
     End Sub
 
     Public Sub AddDir(ByVal cZipDir As String)
-
+        For Each cFile In Directory.GetFiles(cZipDir, "*", SearchOption.AllDirectories)
+            AddFile(cZipDir, cFile, True)
+        Next
     End Sub
 
     ''' <summary>
@@ -122,7 +125,7 @@ Public Class sfZip
             oZip.Save(cFileName)
         End If
         ' The archive is released here, so Open or Read must be called again before more use.
-        oZip.Dispose()
+        If nHwnd = 0 Then oZip.Dispose()
         oZip = Nothing
         Me.Finalize()
     End Sub

@@ -1,0 +1,113 @@
+Imports System.IO
+Imports System.Threading
+Imports Ionic.Zip
+
+''' <summary>Closes the message boxes shown while it lives and keeps their texts.</summary>
+Friend Class ZipBoxes
+    Implements IDisposable
+    Public ReadOnly Texts As New Concurrent.ConcurrentQueue(Of String)
+    Private bStop As Boolean
+
+    Sub New()
+        Dim oSeen As New HashSet(Of Form)
+        Dim oThread As New Thread(Sub()
+                                      Do Until bStop
+                                          For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                              If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible AndAlso oSeen.Add(f) Then
+                                                  Texts.Enqueue(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
+                                                  f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
+                                              End If
+                                          Next
+                                          Thread.Sleep(50)
+                                      Loop
+                                  End Sub)
+        oThread.IsBackground = True
+        oThread.Start()
+    End Sub
+
+    ''' <summary>Pumps this thread's messages until bDone gives True (at most 30 s).</summary>
+    Public Shared Function WaitFor(ByVal bDone As Func(Of Boolean)) As Boolean
+        Dim dEnd = DateTime.Now.AddSeconds(30)
+        Do Until bDone()
+            If DateTime.Now > dEnd Then Return False
+            Application.DoEvents()
+            Thread.Sleep(20)
+        Loop
+        Return True
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        bStop = True
+    End Sub
+End Class
+
+<Collection("zip")>
+Public Class ZipTests
+    Private ReadOnly oZip As New sfZip
+    Private ReadOnly cDir As String = Path.Combine(oZip.TempDirWin, "ziptest" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly cData As String = Path.Combine(cDir, "data")
+
+    Sub New()
+        Directory.CreateDirectory(Path.Combine(cData, "sub"))
+        File.WriteAllText(Path.Combine(cData, "sub", "a.txt"), "alpha")
+        File.WriteAllText(Path.Combine(cData, "q?.txt"), "quest")
+    End Sub
+
+    Private Function Names(ByVal cZip As String) As String()
+        Using z = ZipFile.Read(cZip)
+            Assert.True(z.Entries.All(Function(e) e.UsesEncryption))
+            Return z.EntryFileNames.OrderBy(Function(c) c).ToArray()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub ZipAndUnzipWithPassword()
+        Dim cZip = Path.Combine(cDir, "a.zip")
+        oZip.Open()
+        oZip.Password = "pw"
+        oZip.AddFile(cData, Path.Combine(cData, "sub", "a.txt"))
+        oZip.AddFile(cData, Path.Combine(cData, "q?.txt"), True)
+        oZip.Save(cZip)
+        Assert.Equal({"DATA/Q?.TXT", "SUB/A.TXT"}, Names(cZip))
+
+        Dim oUnzip As New sfZip
+        oUnzip.Read(cZip)
+        oUnzip.Password = "bad"
+        Assert.ThrowsAny(Of ZipException)(Sub() oUnzip.Extract(Path.Combine(cDir, "bad")))
+        oUnzip.Password = "pw"
+        oUnzip.Extract(Path.Combine(cDir, "out"))
+        Assert.Equal("alpha", File.ReadAllText(Path.Combine(cDir, "out", "SUB", "A.TXT")))
+        Assert.Equal("quest", File.ReadAllText(Path.Combine(cDir, "out", "DATA", "Q_.TXT")))
+    End Sub
+
+    <Fact>
+    Public Sub ExtractSkipsEntryLeavingTarget()
+        Dim cZip = Path.Combine(cDir, "evil.zip")
+        Using z As New ZipFile
+            z.AddEntry("ok.txt", "ok")
+            z.AddEntry("../x.txt", "evil")
+            z.Save(cZip)
+        End Using
+        oZip.Read(cZip)
+        oZip.Extract(Path.Combine(cDir, "out"))
+        Assert.True(File.Exists(Path.Combine(cDir, "out", "ok.txt")))
+        Assert.False(File.Exists(Path.Combine(cDir, "x.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub AddDirAndSaveWithWindowHandle()
+        Dim cZip = Path.Combine(cDir, "dir.zip")
+        Using oHost As New Form, oBoxes As New ZipBoxes
+            oHost.Show()
+            oZip.Open()
+            oZip.Password = "pw"
+            oZip.AddDir(cData)
+            oZip.Save(cZip, oHost.Handle.ToInt32())
+            Assert.Null(oZip.oZip)
+            Assert.True(Application.OpenForms.OfType(Of dlgProgressZip).Any())
+            Assert.True(ZipBoxes.WaitFor(Function() Not Application.OpenForms.OfType(Of dlgProgressZip).Any()))
+            Assert.Empty(oBoxes.Texts)
+        End Using
+        Assert.Equal({"DATA/Q?.TXT", "DATA/SUB/A.TXT"}, Names(cZip))
+    End Sub
+End Class
