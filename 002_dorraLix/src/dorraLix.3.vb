@@ -209,14 +209,6 @@ Partial Public Class dorraLix
 
 #Region "Custome property"
 
-    Public ReadOnly Property WordWrap(Optional nRow1 As Integer = 0, Optional nCol1 As Integer = 0, Optional nRow2 As Integer = 0, Optional nCol2 As Integer = 0) As Integer
-        Get
-            ' Passing nRow1 = 0 uses the current selection. Otherwise the 1-based corners become a
-            ' 0-based start plus a count: rows 2 to 5 start at index 1 and span 4 rows.
-            Dim oRange As RangePosition = IIf(nRow1 <> 0, New RangePosition(nRow1 - 1, nCol1 - 1, nRow2 - nRow1 + 1, nCol2 - nCol1 + 1), CurWS.SelectionRange)
-            Return CurWS.GetRangeStyles(oRange).TextWrapMode
-        End Get
-    End Property
 
 #End Region
 

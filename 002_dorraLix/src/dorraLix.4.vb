@@ -13,7 +13,13 @@ Partial Public Class dorraLix
 
 #Region " Properties "
 
-    Public WriteOnly Property WordWrap(Optional ByVal nRow1 As Integer = 0, Optional ByVal nCol1 As Integer = 0, Optional ByVal nRow2 As Integer = 0, Optional ByVal nCol2 As Integer = 0) As Integer
+    Public Property WordWrap(Optional ByVal nRow1 As Integer = 0, Optional ByVal nCol1 As Integer = 0, Optional ByVal nRow2 As Integer = 0, Optional ByVal nCol2 As Integer = 0) As Integer
+        Get
+            ' Passing nRow1 = 0 uses the current selection. Otherwise the 1-based corners become a
+            ' 0-based start plus a count: rows 2 to 5 start at index 1 and span 4 rows.
+            Dim oRange As RangePosition = IIf(nRow1 <> 0, New RangePosition(nRow1 - 1, nCol1 - 1, nRow2 - nRow1 + 1, nCol2 - nCol1 + 1), CurWS.SelectionRange)
+            Return CurWS.GetRangeStyles(oRange).TextWrapMode
+        End Get
         Set(ByVal value As Integer)
             Dim style As New WorksheetRangeStyle
             Dim oRange As RangePosition

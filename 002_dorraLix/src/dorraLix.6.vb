@@ -15,6 +15,15 @@ Partial Public Class dorraLix
     Private WithEvents cbHideZero As New CheckBox
     Private WithEvents DecimalPlaces As New NumericUpDown
     Public EventObj As New EventObj
+    ' Screen column widths over printed ones (the screen's DPI over 96): Print and SaveFile
+    ' divide the widths by it before fitting the pages and multiply them back after.
+    Public NRatio As Single = GetDpiRatio()
+
+    Private Shared Function GetDpiRatio() As Single
+        Using g = System.Drawing.Graphics.FromHwnd(IntPtr.Zero)
+            Return g.DpiX / 96
+        End Using
+    End Function
 
     Public Sub New()
         InitializeComponent()

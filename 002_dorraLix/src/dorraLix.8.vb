@@ -7,8 +7,6 @@ Imports unvell.ReoGrid
 Partial Public Class dorraLix
     Inherits System.Windows.Forms.UserControl
 
-    Public Property Row As Integer
-    Public Property Col As Integer
 
     'Paste New 20210515
     Private Sub leftBoldToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles leftBoldToolStripMenuItem.Click

@@ -1,11 +1,6 @@
 Partial Public Class dorraLix
     Inherits System.Windows.Forms.UserControl
 
-    ''' <summary>
-    ''' The first row of any column filter made from the menu.
-    ''' </summary>
-    Public Property LastRowHeader As Integer
-    Public Property Col As Integer
 
     Private Sub _SetFontSize()
         Dim oStyle = New unvell.ReoGrid.WorksheetRangeStyle()
