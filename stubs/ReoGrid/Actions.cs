@@ -7,7 +7,7 @@ namespace unvell.ReoGrid
     public abstract class WorksheetAction
     {
         public Worksheet Worksheet { get; internal set; }
-        internal object[] Before, After;
+        internal Worksheet.State Before, After;
         public abstract void Do();
     }
 }

@@ -16,9 +16,8 @@ namespace unvell.ReoGrid
         public Worksheet Worksheet { get; internal set; }
         public int Row { get; internal set; }
         public int Column { get; internal set; }
-        public CellPosition Position => new CellPosition(Row, Column);
+        internal CellPosition Position => new CellPosition(Row, Column);
         public object Data { get => data; set => Worksheet.SetCellData(Row, Column, value); }
-        public string DisplayText => Worksheet.GetCellText(Row, Column);
         public CellBody Body
         {
             get => body;
@@ -37,6 +36,10 @@ namespace unvell.ReoGrid
         public bool _hasSfFormula;
         public int _FMD, _sfLen, _sfDec, _sfRecNo;
         public string _sfType;
+        internal static bool Same(Cell a, Cell b) => a == null || b == null ? (a ?? b).Blank
+            : Equals(a.data, b.data) && a.body == b.body && a.DataFormat == b.DataFormat && a.DataFormatArgs == b.DataFormatArgs && a.IsReadOnly == b.IsReadOnly
+              && a.Formula == b.Formula && a.SfFormula == b.SfFormula && WorksheetRangeStyle.Same(a.style, b.style);
+        bool Blank => data == null && body == null && style == null && DataFormatArgs == null && string.IsNullOrEmpty(Formula);
         internal Cell Clone(Worksheet ws, int r, int c)
         {
             var n = (Cell)MemberwiseClone();
@@ -50,7 +53,8 @@ namespace unvell.ReoGrid
     {
         internal Worksheet Sheet; internal bool hidden; internal ushort height = 20;
         public int Row => Sheet.RowHeaders.IndexOf(this);
-        internal object MemberwiseCloneHeader() => MemberwiseClone();
+        internal RowHeader Copy() => (RowHeader)MemberwiseClone();
+        internal bool Same(RowHeader o) => height == o.height && hidden == o.hidden && Equals(Tag, o.Tag) && Text == o.Text && IsAutoHeight == o.IsAutoHeight;
         public object Tag { get; set; }
         public string Text { get; set; }
         public bool IsAutoHeight { get; set; } = true;
@@ -64,7 +68,8 @@ namespace unvell.ReoGrid
     {
         internal Worksheet Sheet; internal bool hidden; internal ushort width = 70;
         public int Index => Sheet.ColumnHeaders.IndexOf(this);
-        internal object MemberwiseCloneHeader() => MemberwiseClone();
+        internal ColumnHeader Copy() => (ColumnHeader)MemberwiseClone();
+        internal bool Same(ColumnHeader o) => width == o.width && hidden == o.hidden && Equals(Tag, o.Tag) && Text == o.Text && ControlSource == o.ControlSource && IsAutoWidth == o.IsAutoWidth;
         public object Tag { get; set; }
         public string Text { get; set; }
         public string ControlSource { get; set; }

@@ -11,7 +11,7 @@ namespace unvell.ReoGrid
     {
         internal readonly List<Worksheet> list = new List<Worksheet>();
         public Worksheet this[int index] => list[index];
-        public Worksheet this[string name] => list.Find(w => w.Name == name);
+        internal Worksheet this[string name] => list.Find(w => w.Name == name);
         public int Count => list.Count;
         public IEnumerator<Worksheet> GetEnumerator() => list.GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => list.GetEnumerator();
@@ -67,7 +67,7 @@ namespace unvell.ReoGrid
             return new Worksheet(name);
         }
         public void AddWorksheet(Worksheet ws) => InsertWorksheet(sheets.Count, ws);
-        public void InsertWorksheet(int index, Worksheet ws)
+        internal void InsertWorksheet(int index, Worksheet ws)
         {
             ws.Control = this;
             sheets.list.Insert(index, ws);
@@ -110,7 +110,7 @@ namespace unvell.ReoGrid
             if (undo.Count == 0) return;
             var a = undo[undo.Count - 1];
             undo.RemoveAt(undo.Count - 1);
-            a.Worksheet.Restore(a.Before);
+            a.Worksheet.Revert(a.After, a.Before);
             redo.Add(a);
             ActionPerformed?.Invoke(this, new WorkbookActionEventArgs(a));
         }
@@ -119,11 +119,10 @@ namespace unvell.ReoGrid
             if (redo.Count == 0) return;
             var a = redo[redo.Count - 1];
             redo.RemoveAt(redo.Count - 1);
-            a.Worksheet.Restore(a.After);
+            a.Worksheet.Revert(a.Before, a.After);
             undo.Add(a);
             ActionPerformed?.Invoke(this, new WorkbookActionEventArgs(a));
         }
-        public void ClearActionHistory() { undo.Clear(); redo.Clear(); }
 
         internal void RaiseScrolled(float dx, float dy) => WorksheetScrolled?.Invoke(this, new WorksheetScrolledEventArgs(current, dx, dy));
     }

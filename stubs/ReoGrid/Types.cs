@@ -70,6 +70,9 @@ namespace unvell.ReoGrid
         public float RotateAngle { get; set; }
         public WorksheetRangeStyle() { }
         public WorksheetRangeStyle(WorksheetRangeStyle s) { if (s != null) CopyFrom(s, PlainStyleFlag.All); Flag = s?.Flag ?? 0; }
+        internal static bool Same(WorksheetRangeStyle a, WorksheetRangeStyle b) => a == b || a != null && b != null && a.BackColor == b.BackColor && a.TextColor == b.TextColor
+            && a.FontName == b.FontName && a.FontSize == b.FontSize && a.Bold == b.Bold && a.Italic == b.Italic && a.Underline == b.Underline
+            && a.Strikethrough == b.Strikethrough && a.HAlign == b.HAlign && a.VAlign == b.VAlign && a.TextWrapMode == b.TextWrapMode && a.RotateAngle == b.RotateAngle;
         internal void CopyFrom(WorksheetRangeStyle s, PlainStyleFlag f)
         {
             if ((f & PlainStyleFlag.BackColor) != 0) BackColor = s.BackColor;

@@ -90,10 +90,11 @@ namespace unvell.ReoGrid
         public object this[int row, int col] { get => GetCellData(row, col); set => SetCellData(row, col, value); }
 
         internal Cell GetCell(int r, int c) => cells.TryGetValue(Key(r, c), out var x) ? x : null;
-        public Cell GetCell(CellPosition p) => GetCell(p.Row, p.Col);
+        internal Cell GetCell(CellPosition p) => GetCell(p.Row, p.Col);
+        internal Cell Make(int row, int col) => CreateAndGetCell(row, col) ?? throw new ArgumentOutOfRangeException("row/col", $"{row},{col}");
         public Cell CreateAndGetCell(int row, int col)
         {
-            if (row < 0 || col < 0 || row >= RowCount || col >= ColumnCount) throw new ArgumentOutOfRangeException("row/col", $"{row},{col}");
+            if (row < 0 || col < 0 || row >= RowCount || col >= ColumnCount) return null;
             var k = Key(row, col);
             if (!cells.TryGetValue(k, out var c)) cells[k] = c = new Cell(this, row, col);
             return c;
@@ -110,7 +111,7 @@ namespace unvell.ReoGrid
                 return;
             }
             if (data is object[] l) { for (int c = 0; c < l.Length; c++) SetCellData(row, col + c, l[c]); return; }
-            var cell = CreateAndGetCell(row, col);
+            var cell = Make(row, col);
             if (data is CellBody b) { cell.Body = b; return; }
             cell.data = data;
             OnCellDataChanged(cell);
@@ -201,7 +202,7 @@ namespace unvell.ReoGrid
         {
             foreach (var p in Positions(range))
             {
-                var c = CreateAndGetCell(p.Row, p.Col);
+                var c = Make(p.Row, p.Col);
                 if (c.style == null) c.style = new WorksheetRangeStyle(DefaultStyle);
                 c.style.CopyFrom(style, style.Flag);
             }
@@ -252,14 +253,13 @@ namespace unvell.ReoGrid
         }
         public void SetRangeDataFormat(RangePosition range, CellDataFormatFlag flag, object args)
         {
-            foreach (var p in Positions(range)) { var c = CreateAndGetCell(p.Row, p.Col); c.DataFormat = flag; c.DataFormatArgs = args; }
+            foreach (var p in Positions(range)) { var c = Make(p.Row, p.Col); c.DataFormat = flag; c.DataFormatArgs = args; }
             Invalidate();
         }
 
         public void SetSettings(WorksheetSettings s, bool on) { settings = on ? settings | s : settings & ~s; Invalidate(); }
         public bool HasSettings(WorksheetSettings s) => (settings & s) == s;
         public void EnableSettings(WorksheetSettings s) => SetSettings(s, true);
-        public void DisableSettings(WorksheetSettings s) => SetSettings(s, false);
 
         public bool IsRowVisible(int row) => row >= 0 && row < rows.Count && !rows[row].hidden;
         public bool IsColumnVisible(int col) => col >= 0 && col < cols.Count && !cols[col].hidden;
@@ -283,13 +283,11 @@ namespace unvell.ReoGrid
             for (int i = col; i < col + count && i < cols.Count; i++) cols[i].width = width(i);
             OnColumnsWidthChanged(col, count);
         }
-        public void SetColumnsWidth(int col, int count, ushort width) => SetColumnsWidth(col, count, i => width);
         public void SetRowsHeight(int row, int count, Func<int, ushort> height, bool updateMaxOffset)
         {
             for (int i = row; i < row + count && i < rows.Count; i++) rows[i].height = height(i);
             OnRowsHeightChanged(row, count);
         }
-        public void SetRowsHeight(int row, int count, ushort height) => SetRowsHeight(row, count, i => height, true);
 
         internal Font CellFont(WorksheetRangeStyle s)
         {
@@ -387,10 +385,14 @@ namespace unvell.ReoGrid
         public CellPosition FocusPos
         {
             get => focus;
-            set { focus = value; if (!selection.Contains(value.Row, value.Col)) SelectionRange = new RangePosition(value.Row, value.Col, 1, 1); Invalidate(); }
+            set
+            {
+                value = new CellPosition(Math.Max(0, Math.Min(value.Row, RowCount - 1)), Math.Max(0, Math.Min(value.Col, ColumnCount - 1)));
+                if (!selection.Contains(value.Row, value.Col)) SelectionRange = new RangePosition(value.Row, value.Col, 1, 1);
+                focus = value;
+                Invalidate();
+            }
         }
-        public void SelectRange(RangePosition r) => SelectionRange = r;
-        public void SelectRange(int row, int col, int rows, int cols) => SelectionRange = new RangePosition(row, col, rows, cols);
 
         public void ScrollToCell(int row, int col) => Control?.ScrollToCell(this, row, col);
         public void ScrollToCell(CellPosition pos) => ScrollToCell(pos.Row, pos.Col);
@@ -431,13 +433,13 @@ namespace unvell.ReoGrid
                 : (RangePosition?)new RangePosition(x.Value.Item1, m.Col, x.Value.Item2, m.Cols));
             selection = FixRange(selection); if (selection.IsEmpty) selection = new RangePosition(0, 0, 1, 1);
         }
-        public void InsertColumns(int col, int count)
+        internal void InsertColumns(int col, int count)
         {
             for (int i = 0; i < count; i++) cols.Insert(Math.Min(col, cols.Count), new ColumnHeader { Sheet = this });
             ShiftAll((r, c) => (r, c >= col ? c + count : c), m => m.Col >= col ? new RangePosition(m.Row, m.Col + count, m.Rows, m.Cols)
                 : m.EndCol >= col ? new RangePosition(m.Row, m.Col, m.Rows, m.Cols + count) : m);
         }
-        public void DeleteColumns(int col, int count)
+        internal void DeleteColumns(int col, int count)
         {
             count = Math.Min(count, cols.Count - col);
             if (count <= 0) return;
@@ -498,25 +500,42 @@ namespace unvell.ReoGrid
             SelectionRange = new RangePosition(selection.Row, selection.Col, clip.Rows, clip.Cols);
         }
 
-        // Whole-sheet copy, used by the undo stack.
-        internal object[] Snapshot() => new object[]
+        // Sheet copies for the undo stack; Revert sets back only what differs between two copies.
+        internal class State
         {
-            cells.ToDictionary(k => k.Key, k => k.Value.Clone(this, k.Value.Row, k.Value.Column)), new Dictionary<long, RangeBorderStyle>(hBorders),
-            new Dictionary<long, RangeBorderStyle>(vBorders), merges.ToList(), rows.Select(h => (RowHeader)h.MemberwiseCloneHeader()).ToList(),
-            cols.Select(h => (ColumnHeader)h.MemberwiseCloneHeader()).ToList(), selection
+            public Dictionary<long, Cell> Cells; public Dictionary<long, RangeBorderStyle> H, V; public List<RangePosition> Merges;
+            public List<RowHeader> Rows; public List<ColumnHeader> Cols;
+        }
+        internal State Snapshot() => new State
+        {
+            Cells = cells.ToDictionary(k => k.Key, k => k.Value.Clone(this, k.Value.Row, k.Value.Column)), H = new Dictionary<long, RangeBorderStyle>(hBorders),
+            V = new Dictionary<long, RangeBorderStyle>(vBorders), Merges = merges.ToList(), Rows = rows.Select(h => h.Copy()).ToList(), Cols = cols.Select(h => h.Copy()).ToList()
         };
-        internal void Restore(object[] s)
+        internal void Revert(State now, State to)
         {
-            cells = ((Dictionary<long, Cell>)s[0]).ToDictionary(k => k.Key, k => k.Value.Clone(this, k.Value.Row, k.Value.Column));
-            hBorders = new Dictionary<long, RangeBorderStyle>((Dictionary<long, RangeBorderStyle>)s[1]);
-            vBorders = new Dictionary<long, RangeBorderStyle>((Dictionary<long, RangeBorderStyle>)s[2]);
-            merges = ((List<RangePosition>)s[3]).ToList();
-            rows.Clear(); rows.AddRange(((List<RowHeader>)s[4]).Select(h => (RowHeader)h.MemberwiseCloneHeader()));
-            cols.Clear(); cols.AddRange(((List<ColumnHeader>)s[5]).Select(h => (ColumnHeader)h.MemberwiseCloneHeader()));
-            selection = FixRange((RangePosition)s[6]); focus = selection.StartPos;
-            foreach (var c in cells.Values) OnCellDataChanged(c);
+            foreach (var k in now.Cells.Keys.Union(to.Cells.Keys).ToList())
+            {
+                now.Cells.TryGetValue(k, out var a); to.Cells.TryGetValue(k, out var b);
+                if (Cell.Same(a, b)) continue;
+                if (b == null) cells.Remove(k); else cells[k] = b.Clone(this, b.Row, b.Column);
+                if (a != null || b != null) OnCellDataChanged(b == null ? new Cell(this, a.Row, a.Column) : cells[k]);
+            }
+            void Borders(Dictionary<long, RangeBorderStyle> cur, Dictionary<long, RangeBorderStyle> x, Dictionary<long, RangeBorderStyle> y)
+            {
+                foreach (var k in x.Keys.Union(y.Keys).ToList())
+                {
+                    x.TryGetValue(k, out var p); y.TryGetValue(k, out var q);
+                    if (p != q) { if (q == null) cur.Remove(k); else cur[k] = q; }
+                }
+            }
+            Borders(hBorders, now.H, to.H); Borders(vBorders, now.V, to.V);
+            if (!now.Merges.SequenceEqual(to.Merges)) merges = to.Merges.ToList();
+            if (now.Rows.Count != to.Rows.Count) { rows.Clear(); rows.AddRange(to.Rows.Select(h => h.Copy())); }
+            else for (int i = 0; i < to.Rows.Count && i < rows.Count; i++) if (!now.Rows[i].Same(to.Rows[i])) rows[i] = to.Rows[i].Copy();
+            if (now.Cols.Count != to.Cols.Count) { cols.Clear(); cols.AddRange(to.Cols.Select(h => h.Copy())); }
+            else for (int i = 0; i < to.Cols.Count && i < cols.Count; i++) if (!now.Cols[i].Same(to.Cols[i])) cols[i] = to.Cols[i].Copy();
+            selection = FixRange(selection); if (selection.IsEmpty) selection = new RangePosition(0, 0, 1, 1);
             Invalidate();
-            SelectionRangeChanged?.Invoke(this, new RangeEventArgs(selection));
         }
 
         public void Dispose() { cells.Clear(); Control = null; }
