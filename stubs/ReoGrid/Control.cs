@@ -103,6 +103,7 @@ namespace unvell.ReoGrid
             redo.Clear();
             ActionPerformed?.Invoke(this, new WorkbookActionEventArgs(action));
         }
+        internal void ClearActionHistory() { undo.Clear(); redo.Clear(); }
         public bool CanUndo() => undo.Count > 0;
         public bool CanRedo() => redo.Count > 0;
         public void Undo()
