@@ -143,8 +143,10 @@ namespace unvell.ReoGrid
         int resizeCol = -1, resizeRow = -1, dragStart;
         CellPosition anchor;
 
-        // Hook for drawings over the cells (floating objects).
-        partial void PaintOverlay(System.Drawing.Graphics g, Worksheet ws, SheetLayout l);
+        // Hooks for floating objects and header drop-downs: origin is where sheet pixel (0, 0) of the scrolled cell area lies.
+        partial void PaintOverlays(System.Drawing.Graphics g, Worksheet ws, Point origin);
+        partial void OnColumnHeaderMouseDown(Worksheet ws, int col, Rectangle headerRect, Point mouse, ref bool handled);
+        internal Rectangle ColumnHeaderRect(int col) { var l = Layout(); return new Rectangle(l.X(col), 0, l.ColLeft[col + 1] - l.ColLeft[col], l.HY); }
 
         partial void InitView()
         {
@@ -260,12 +262,11 @@ namespace unvell.ReoGrid
                 if (ws.HasSettings(WorksheetSettings.View_ShowPageBreaks))
                     using (var p = new Pen(Color.Blue) { DashStyle = DashStyle.Dash })
                     {
-                        foreach (var r in ws.RowPageBreaks.Where(r => r <= ws.RowCount)) g.DrawLine(p, l.HX, l.Y(r) - 1, v.Width, l.Y(r) - 1);
-                        foreach (var c in ws.ColumnPageBreaks.Where(c => c <= ws.ColumnCount)) g.DrawLine(p, l.X(c) - 1, l.HY, l.X(c) - 1, v.Height);
+                        foreach (var r in ws.PageBreakRows.Where(r => r <= ws.RowCount)) g.DrawLine(p, l.HX, l.Y(r) - 1, v.Width, l.Y(r) - 1);
+                        foreach (var c in ws.PageBreakCols.Where(c => c <= ws.ColumnCount)) g.DrawLine(p, l.X(c) - 1, l.HY, l.X(c) - 1, v.Height);
                     }
                 var st2 = g.Save();
                 g.SetClip(new Rectangle(l.HX, l.HY, v.Width - l.HX, v.Height - l.HY));
-                PaintOverlay(g, ws, l);
                 var sel = ws.FixRange(ws.SelectionRange);
                 if (!sel.IsEmpty)
                 {
@@ -275,6 +276,9 @@ namespace unvell.ReoGrid
                 }
                 g.Restore(st2);
                 PaintHeaders(g, ws, l, v, r0, r1, c0, c1);
+                g.SetClip(v);
+                PaintOverlays(g, ws, new Point(l.HX - l.SX, l.HY - l.SY));
+                g.ResetClip();
                 ws.RaiseDrawCell(new DrawCellEventArgs(g, Math.Min(r0, l.FR > 0 ? 0 : r0), Math.Min(c0, l.FC > 0 ? 0 : c0), r1, c1));
             }
             if (SheetTabVisible) PaintTabs(g);
@@ -500,6 +504,9 @@ namespace unvell.ReoGrid
                 case Part.ColHead:
                     var l = Layout();
                     if (!right && (resizeCol = EdgeCol(l, e.X)) >= 0) { dragStart = e.X - ws.ColumnHeaders[resizeCol].width; break; }
+                    bool done = false;
+                    OnColumnHeaderMouseDown(ws, c, ColumnHeaderRect(c), e.Location, ref done);
+                    if (done) { Invalidate(); break; }
                     var sel = ws.SelectionRange;
                     if (!right || c < sel.Col || c > sel.EndCol || sel.Rows < ws.RowCount)
                     {
@@ -523,12 +530,12 @@ namespace unvell.ReoGrid
                     break;
                 case Part.Cell:
                     var p = new CellPosition(r, c);
-                    if (right) { if (!ws.SelectionRange.Contains(r, c)) { anchor = p; Select(p, p, true); } }
+                    var a = CellArgs(e, r, c);
+                    if (ws.GetCell(r, c)?.body?.OnMouseDown(a) == true) { }
+                    else if (right) { if (!ws.SelectionRange.Contains(r, c)) { anchor = p; Select(p, p, true); } }
                     else if (shift) Select(anchor, p, false);
                     else { anchor = p; Select(p, p, true); dragging = true; }
-                    var a = CellArgs(e, r, c);
                     ws.RaiseMouseDown(a);
-                    ws.GetCell(r, c)?.body?.OnMouseDown(a);
                     Invalidate();
                     break;
             }
@@ -567,8 +574,8 @@ namespace unvell.ReoGrid
             if (resizeRow >= 0) { int r = resizeRow; resizeRow = -1; ws.OnRowsHeightChanged(r, 1); return; }
             if (HitTest(e.Location, out int row, out int col) != Part.Cell) return;
             var a = CellArgs(e, row, col);
-            ws.RaiseMouseUp(a);
             ws.GetCell(row, col)?.body?.OnMouseUp(a);
+            ws.RaiseMouseUp(a);
             Invalidate();
         }
 
@@ -576,7 +583,7 @@ namespace unvell.ReoGrid
         {
             base.OnMouseDoubleClick(e);
             var part = HitTest(e.Location, out int r, out int c);
-            if (part == Part.Cell && e.Button == MouseButtons.Left) StartEdit();
+            if (part == Part.Cell && e.Button == MouseButtons.Left && current.GetCell(r, c)?.body == null) StartEdit();
             else if (part == Part.ColHead) { int ec = EdgeCol(Layout(), e.X); if (ec >= 0) current.AutoFitColumnWidth(ec, true); }
             else if (part == Part.RowHead) { int er = EdgeRow(Layout(), e.Y); if (er >= 0) current.AutoFitRowHeight(er, true); }
         }
