@@ -56,8 +56,9 @@ namespace unvell.ReoGrid
                 EndEdit(true);
                 current = value;
                 Invalidate();
+                if (current == null) return;
                 CurrentWorksheetChanged?.Invoke(this, EventArgs.Empty);
-                if (current != null) current.FirstActivate = false;
+                current.FirstActivate = false;
             }
         }
         public Worksheet CreateWorksheet(string name = null)

@@ -375,7 +375,7 @@ namespace unvell.ReoGrid
             editor.Visible = false;
             if (!apply || ws == null || editPos.Row >= ws.RowCount || editPos.Col >= ws.ColumnCount) return;
             object data = text;
-            if (ws.HasSettings(WorksheetSettings.Edit_AutoFormatCell) && !text.StartsWith("=") && double.TryParse(text, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.CurrentCulture, out double d)) data = d;
+            if (ws.HasSettings(WorksheetSettings.Edit_AutoFormatCell) && !text.StartsWith("=") && ws.GetCell(editPos)?.DataFormat != DataFormat.CellDataFormatFlag.Text && double.TryParse(text, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.CurrentCulture, out double d)) data = d;
             var a = new CellAfterEditEventArgs(ws.CreateAndGetCell(editPos), data);
             ws.RaiseAfterCellEdit(a);
             DoAction(ws, new SetCellDataAction(editPos, a.NewData));
