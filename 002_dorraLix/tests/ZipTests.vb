@@ -2,13 +2,17 @@ Imports System.IO
 Imports System.Threading
 Imports Ionic.Zip
 
-''' <summary>Closes the message boxes shown while it lives and keeps their texts.</summary>
+''' <summary>Plays the host's UI thread: installed as this thread's context, it runs what is
+''' posted to it while WaitFor pumps; closes the message boxes shown meanwhile, keeping their texts.</summary>
 Friend Class ZipBoxes
+    Inherits SynchronizationContext
     Implements IDisposable
     Public ReadOnly Texts As New Concurrent.ConcurrentQueue(Of String)
+    Private ReadOnly oPosted As New Concurrent.ConcurrentQueue(Of Action)
     Private bStop As Boolean
 
     Sub New()
+        SetSynchronizationContext(Me)
         Dim oSeen As New HashSet(Of Form)
         Dim oThread As New Thread(Sub()
                                       Do Until bStop
@@ -25,11 +29,19 @@ Friend Class ZipBoxes
         oThread.Start()
     End Sub
 
-    ''' <summary>Pumps this thread's messages until bDone gives True (at most 30 s).</summary>
-    Public Shared Function WaitFor(ByVal bDone As Func(Of Boolean)) As Boolean
+    Public Overrides Sub Post(ByVal d As SendOrPostCallback, ByVal state As Object)
+        oPosted.Enqueue(Sub() d(state))
+    End Sub
+
+    ''' <summary>Pumps until bDone gives True (at most 30 s).</summary>
+    Public Function WaitFor(ByVal bDone As Func(Of Boolean)) As Boolean
         Dim dEnd = DateTime.Now.AddSeconds(30)
+        Dim a As Action = Nothing
         Do Until bDone()
             If DateTime.Now > dEnd Then Return False
+            Do While oPosted.TryDequeue(a)
+                a()
+            Loop
             Application.DoEvents()
             Thread.Sleep(20)
         Loop
@@ -105,7 +117,7 @@ Public Class ZipTests
             oZip.Save(cZip, oHost.Handle.ToInt32())
             Assert.Null(oZip.oZip)
             Assert.True(Application.OpenForms.OfType(Of dlgProgressZip).Any())
-            Assert.True(ZipBoxes.WaitFor(Function() Not Application.OpenForms.OfType(Of dlgProgressZip).Any()))
+            Assert.True(oBoxes.WaitFor(Function() Not Application.OpenForms.OfType(Of dlgProgressZip).Any()))
             Assert.Empty(oBoxes.Texts)
         End Using
         Assert.Equal({"DATA/Q?.TXT", "DATA/SUB/A.TXT"}, Names(cZip))
