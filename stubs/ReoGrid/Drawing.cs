@@ -6,6 +6,16 @@ namespace unvell.ReoGrid
     public partial class Worksheet
     {
         public List<Drawing.DrawingObject> FloatingObjects { get; } = new List<Drawing.DrawingObject>();
+
+    }
+
+    public partial class ReoGridControl
+    {
+        partial void PaintOverlays(System.Drawing.Graphics g, Worksheet ws, System.Drawing.Point origin)
+        {
+            foreach (var o in ws.FloatingObjects) o.Draw(g, new System.Drawing.RectangleF(origin.X + o.Location.X, origin.Y + o.Location.Y, o.Width, o.Height));
+            PaintFilterButtons(g, ws);
+        }
     }
 }
 
@@ -26,14 +36,15 @@ namespace unvell.ReoGrid.Drawing
         public Graphics.Point Location { get; set; }
         public float Width { get; set; }
         public float Height { get; set; }
+        internal virtual void Draw(System.Drawing.Graphics g, System.Drawing.RectangleF r) { }
     }
 
     public class ImageObject : DrawingObject
     {
         public System.Drawing.Image Image { get; set; }
         public ImageObject(System.Drawing.Image image) { Image = image; if (image != null) { Width = image.Width; Height = image.Height; } }
+        internal override void Draw(System.Drawing.Graphics g, System.Drawing.RectangleF r) { if (Image != null) g.DrawImage(Image, r); }
     }
-
     public class RichText
     {
         public List<(string Text, string FontName, float FontSize, System.Drawing.FontStyle Style)> Runs { get; } = new List<(string, string, float, System.Drawing.FontStyle)>();
