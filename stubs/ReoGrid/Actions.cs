@@ -72,7 +72,6 @@ namespace unvell.ReoGrid.Actions
     {
         public CellPosition Position { get; } public object Data { get; }
         public SetCellDataAction(CellPosition pos, object data) { Position = pos; Data = data; }
-        public SetCellDataAction(int row, int col, object data) : this(new CellPosition(row, col), data) { }
         public override void Do() => Worksheet.SetCellData(Position, Data);
     }
     public class StepRangeFontSizeAction : WorksheetAction

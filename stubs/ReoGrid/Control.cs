@@ -94,7 +94,7 @@ namespace unvell.ReoGrid
         partial void OnSettingsChanged();
 
         public void DoAction(WorksheetAction action) => DoAction(current, action);
-        public void DoAction(Worksheet ws, WorksheetAction action)
+        internal void DoAction(Worksheet ws, WorksheetAction action)
         {
             action.Worksheet = ws;
             action.Before = ws.Snapshot();

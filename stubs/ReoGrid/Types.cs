@@ -10,7 +10,7 @@ namespace unvell.ReoGrid
         public int Row { get; set; }
         public int Col { get; set; }
         public CellPosition(int row, int col) { Row = row; Col = col; }
-        public CellPosition(string address)
+        internal CellPosition(string address)
         {
             int i = 0, c = 0, r = 0;
             address = address.Replace("$", "").ToUpperInvariant();
@@ -32,9 +32,9 @@ namespace unvell.ReoGrid
         public int EndRow => Row + Rows - 1;
         public int EndCol => Col + Cols - 1;
         public CellPosition StartPos => new CellPosition(Row, Col);
-        public bool IsEmpty => Rows <= 0 || Cols <= 0;
-        public bool Contains(int r, int c) => r >= Row && r <= EndRow && c >= Col && c <= EndCol;
-        public bool IntersectWith(RangePosition o) => o.Row <= EndRow && o.EndRow >= Row && o.Col <= EndCol && o.EndCol >= Col;
+        internal bool IsEmpty => Rows <= 0 || Cols <= 0;
+        internal bool Contains(int r, int c) => r >= Row && r <= EndRow && c >= Col && c <= EndCol;
+        internal bool IntersectWith(RangePosition o) => o.Row <= EndRow && o.EndRow >= Row && o.Col <= EndCol && o.EndCol >= Col;
         public static bool operator ==(RangePosition a, RangePosition b) => a.Row == b.Row && a.Col == b.Col && a.Rows == b.Rows && a.Cols == b.Cols;
         public static bool operator !=(RangePosition a, RangePosition b) => !(a == b);
         public override bool Equals(object o) => o is RangePosition r && r == this;
@@ -69,7 +69,7 @@ namespace unvell.ReoGrid
         public TextWrapMode TextWrapMode { get; set; }
         public float RotateAngle { get; set; }
         public WorksheetRangeStyle() { }
-        public WorksheetRangeStyle(WorksheetRangeStyle s) { if (s != null) CopyFrom(s, PlainStyleFlag.All); Flag = s?.Flag ?? 0; }
+        internal WorksheetRangeStyle(WorksheetRangeStyle s) { if (s != null) CopyFrom(s, PlainStyleFlag.All); Flag = s?.Flag ?? 0; }
         internal static bool Same(WorksheetRangeStyle a, WorksheetRangeStyle b) => a == b || a != null && b != null && a.BackColor == b.BackColor && a.TextColor == b.TextColor
             && a.FontName == b.FontName && a.FontSize == b.FontSize && a.Bold == b.Bold && a.Italic == b.Italic && a.Underline == b.Underline
             && a.Strikethrough == b.Strikethrough && a.HAlign == b.HAlign && a.VAlign == b.VAlign && a.TextWrapMode == b.TextWrapMode && a.RotateAngle == b.RotateAngle;
@@ -145,7 +145,7 @@ namespace unvell.ReoGrid.Outline
         public int Count { get; internal set; }
         public bool Collapsed { get; private set; }
         public void Collapse() { Collapsed = true; Apply(); }
-        public void Expand() { Collapsed = false; Apply(); }
+        internal void Expand() { Collapsed = false; Apply(); }
         void Apply()
         {
             if (Kind == RowOrColumn.Row) { if (Collapsed) Sheet.HideRows(Start, Count); else Sheet.ShowRows(Start, Count); }

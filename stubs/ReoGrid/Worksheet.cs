@@ -117,9 +117,8 @@ namespace unvell.ReoGrid
             OnCellDataChanged(cell);
             Invalidate();
         }
-        public void SetCellData(CellPosition pos, object data) => SetCellData(pos.Row, pos.Col, data);
+        internal void SetCellData(CellPosition pos, object data) => SetCellData(pos.Row, pos.Col, data);
         public object GetCellData(int row, int col) => GetCell(row, col)?.data;
-        public object GetCellData(CellPosition pos) => GetCellData(pos.Row, pos.Col);
 
         // All display text goes through here.
         public string GetCellText(int row, int col)
@@ -127,7 +126,6 @@ namespace unvell.ReoGrid
             var c = GetCell(row, col);
             return c == null ? "" : FormatData(c.data, c.DataFormat, c.DataFormatArgs);
         }
-        public string GetCellText(CellPosition pos) => GetCellText(pos.Row, pos.Col);
 
         internal static string FormatData(object d, CellDataFormatFlag f, object args)
         {
@@ -196,7 +194,6 @@ namespace unvell.ReoGrid
             var s = new WorksheetRangeStyle(c?.style ?? DefaultStyle) { Flag = PlainStyleFlag.All };
             return s;
         }
-        public WorksheetRangeStyle GetCellStyles(int row, int col) => GetCellStyles(new CellPosition(row, col));
         public WorksheetRangeStyle GetRangeStyles(RangePosition range) => GetCellStyles(FixRange(range).StartPos);
         public void SetRangeStyles(RangePosition range, WorksheetRangeStyle style)
         {
@@ -360,7 +357,6 @@ namespace unvell.ReoGrid
 
         public CellPosition FreezePos { get; private set; }
         public void FreezeToCell(int row, int col) { FreezePos = new CellPosition(Math.Max(row, 0), Math.Max(col, 0)); Invalidate(); }
-        public void FreezeToCell(CellPosition pos) => FreezeToCell(pos.Row, pos.Col);
 
         public RangePosition SelectionRange
         {
