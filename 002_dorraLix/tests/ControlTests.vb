@@ -397,6 +397,15 @@ Public Class ControlTests
     End Sub
 
     <Fact>
+    Public Sub PrintPreviewDlg_PageBoxMovesThePreview()
+        Using oDlg As New Global.dorraLix.PrintPreviewDlg
+            oDlg.PageUpDown.Maximum = 3
+            oDlg.PageUpDown.Value = 3
+            Assert.Equal(2, oDlg.PrintPreviewControl.StartPage)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Job17_RegisterWritesTheControlKeysAndUnregisterRemovesThem()
         Dim cKey = "Software\Classes\CLSID\" & Global.dorraLix.ComRegistration.Clsid(GetType(Global.dorraLix.dorraLix))
         Global.dorraLix.dorraLix.Register(GetType(Global.dorraLix.dorraLix))
