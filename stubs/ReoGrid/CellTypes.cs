@@ -9,9 +9,9 @@ namespace unvell.ReoGrid.CellTypes
     public class CellBody
     {
         public Cell Cell { get; internal set; }
-        public virtual void OnPaint(System.Drawing.Graphics g, Rectangle bounds) { }
-        public virtual bool OnMouseDown(CellMouseEventArgs e) => false;
-        public virtual bool OnMouseUp(CellMouseEventArgs e) => false;
+        internal virtual void OnPaint(System.Drawing.Graphics g, Rectangle bounds) { }
+        internal virtual bool OnMouseDown(CellMouseEventArgs e) => false;
+        internal virtual bool OnMouseUp(CellMouseEventArgs e) => false;
         internal void Invalidate() => Cell?.Worksheet?.Invalidate();
         internal static void DrawImage(System.Drawing.Graphics g, Image img, Rectangle b, bool zoom, bool clip)
         {
@@ -36,10 +36,10 @@ namespace unvell.ReoGrid.CellTypes
             set { if (isChecked == value) return; isChecked = value; Invalidate(); CheckChanged?.Invoke(this, EventArgs.Empty); }
         }
         public event EventHandler CheckChanged;
-        public override void OnPaint(System.Drawing.Graphics g, Rectangle b) =>
+        internal override void OnPaint(System.Drawing.Graphics g, Rectangle b) =>
             ControlPaint.DrawCheckBox(g, b.X + (b.Width - 13) / 2, b.Y + (b.Height - 13) / 2, 13, 13, ButtonState.Flat | (isChecked ? ButtonState.Checked : 0));
-        public override bool OnMouseDown(CellMouseEventArgs e) => true;
-        public override bool OnMouseUp(CellMouseEventArgs e) { if (e.Buttons == MouseButtons.Left) IsChecked = !isChecked; return true; }
+        internal override bool OnMouseDown(CellMouseEventArgs e) => true;
+        internal override bool OnMouseUp(CellMouseEventArgs e) { if (e.Buttons == MouseButtons.Left) IsChecked = !isChecked; return true; }
     }
 
     public class ImageButtonCell : CellBody
@@ -47,15 +47,15 @@ namespace unvell.ReoGrid.CellTypes
         Image image; bool pressed;
         public Image Image { get => image; set { image = value; Invalidate(); } }
         public event EventHandler<CellMouseEventArgs> Click;
-        public override void OnPaint(System.Drawing.Graphics g, Rectangle b)
+        internal override void OnPaint(System.Drawing.Graphics g, Rectangle b)
         {
             b.Inflate(-1, -1);
             ControlPaint.DrawButton(g, b, pressed ? ButtonState.Pushed : ButtonState.Normal);
             b.Inflate(-3, -3);
             DrawImage(g, image, b, true, false);
         }
-        public override bool OnMouseDown(CellMouseEventArgs e) { pressed = true; Invalidate(); return true; }
-        public override bool OnMouseUp(CellMouseEventArgs e)
+        internal override bool OnMouseDown(CellMouseEventArgs e) { pressed = true; Invalidate(); return true; }
+        internal override bool OnMouseUp(CellMouseEventArgs e)
         {
             if (!pressed) return true;
             pressed = false; Invalidate();
@@ -71,6 +71,6 @@ namespace unvell.ReoGrid.CellTypes
         Image image;
         public Image Image { get => image; set { image = value; Invalidate(); } }
         public ImageCellViewMode ViewMode { get; set; }
-        public override void OnPaint(System.Drawing.Graphics g, Rectangle b) => DrawImage(g, image, b, ViewMode == ImageCellViewMode.Zoom, ViewMode == ImageCellViewMode.Clip);
+        internal override void OnPaint(System.Drawing.Graphics g, Rectangle b) => DrawImage(g, image, b, ViewMode == ImageCellViewMode.Zoom, ViewMode == ImageCellViewMode.Clip);
     }
 }

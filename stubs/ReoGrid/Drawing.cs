@@ -41,7 +41,7 @@ namespace unvell.ReoGrid.Drawing
 
     public class ImageObject : DrawingObject
     {
-        public System.Drawing.Image Image { get; set; }
+        internal System.Drawing.Image Image { get; }
         public ImageObject(System.Drawing.Image image) { Image = image; if (image != null) { Width = image.Width; Height = image.Height; } }
         internal override void Draw(System.Drawing.Graphics g, System.Drawing.RectangleF r) { if (Image != null) g.DrawImage(Image, r); }
     }

@@ -42,7 +42,7 @@ namespace unvell.ReoGrid.Data
     public class AutoColumnFilter
     {
         internal readonly Dictionary<int, HashSet<string>> excluded = new Dictionary<int, HashSet<string>>();
-        public Worksheet Worksheet { get; }
+        internal Worksheet Worksheet { get; }
         public RangePosition ApplyRange { get; set; }
         internal AutoColumnFilter(Worksheet ws, RangePosition range) { Worksheet = ws; ApplyRange = range; ws.filters.Add(this); ws.Invalidate(); }
 
@@ -84,9 +84,9 @@ namespace unvell.ReoGrid.Actions
 {
     public class CreateAutoFilterAction : WorksheetAction
     {
-        public RangePosition Range { get; }
+        readonly RangePosition range;
         public Data.AutoColumnFilter AutoColumnFilter { get; private set; }
-        public CreateAutoFilterAction(RangePosition range) { Range = range; }
-        public override void Do() => AutoColumnFilter = new Data.AutoColumnFilter(Worksheet, Range);
+        public CreateAutoFilterAction(RangePosition range) { this.range = range; }
+        public override void Do() => AutoColumnFilter = new Data.AutoColumnFilter(Worksheet, range);
     }
 }
