@@ -194,6 +194,7 @@ namespace unvell.ReoGrid
             var s = new WorksheetRangeStyle(c?.style ?? DefaultStyle) { Flag = PlainStyleFlag.All };
             return s;
         }
+        public WorksheetRangeStyle GetCellStyles(int row, int col) => GetCellStyles(new CellPosition(row, col));
         public WorksheetRangeStyle GetRangeStyles(RangePosition range) => GetCellStyles(FixRange(range).StartPos);
         public void SetRangeStyles(RangePosition range, WorksheetRangeStyle style)
         {
