@@ -91,12 +91,13 @@ namespace unvell.ReoGrid
         public PrintSession CreatePrintSession(bool init = false) => new PrintSession(new[] { this });
 
         // Draws the page (titles, then the page's cells) with its top-left at (0, 0) in sheet pixels.
-        internal void DrawPage(System.Drawing.Graphics g, RangePosition page, bool grid)
+        // tu scales the text alone (see PrintSession.PrintPage).
+        internal void DrawPage(System.Drawing.Graphics g, RangePosition page, bool grid, float tu)
         {
             var t = PrintTitles;
             int th = TitleHeight(page.Row);
-            if (th > 0) { DrawBlock(g, new RangePosition(t.Row, page.Col, t.Rows, page.Cols), grid); g.TranslateTransform(0, th); }
-            DrawBlock(g, page, grid);
+            if (th > 0) DrawBlock(g, new RangePosition(t.Row, page.Col, t.Rows, page.Cols), grid, 0, tu);
+            DrawBlock(g, page, grid, th, tu);
         }
         internal SizeF PageSize(RangePosition p)
         {
@@ -104,10 +105,11 @@ namespace unvell.ReoGrid
             return new SizeF(Enumerable.Range(p.Col, p.Cols).Sum(ColSize), Enumerable.Range(p.Row, p.Rows).Sum(RowSize) + TitleHeight(p.Row));
         }
 
-        void DrawBlock(System.Drawing.Graphics g, RangePosition r, bool grid)
+        void DrawBlock(System.Drawing.Graphics g, RangePosition r, bool grid, float y0, float tu)
         {
             r = FixRange(r);
             var xs = new float[r.Cols + 1]; var ys = new float[r.Rows + 1];
+            ys[0] = y0;
             for (int i = 0; i < r.Cols; i++) xs[i + 1] = xs[i] + ColSize(r.Col + i);
             for (int i = 0; i < r.Rows; i++) ys[i + 1] = ys[i] + RowSize(r.Row + i);
             RectangleF? Rect(int row, int col)
@@ -124,7 +126,7 @@ namespace unvell.ReoGrid
                     using (var b = new SolidBrush(c.style.BackColor)) g.FillRectangle(b, rc);
             if (grid)
             {
-                foreach (var x in xs) g.DrawLine(Pens.Silver, x, 0, x, ys[r.Rows]);
+                foreach (var x in xs) g.DrawLine(Pens.Silver, x, y0, x, ys[r.Rows]);
                 foreach (var y in ys) g.DrawLine(Pens.Silver, 0, y, xs[r.Cols], y);
                 foreach (var m in merges.Where(m => m.IntersectWith(r)))
                     if (Rect(Math.Max(m.Row, r.Row), Math.Max(m.Col, r.Col)) is RectangleF rc)
@@ -133,6 +135,8 @@ namespace unvell.ReoGrid
                         using (var b = new SolidBrush(c?.style != null && c.style.BackColor.A > 0 ? c.style.BackColor : Color.White)) g.FillRectangle(b, rc.X + 0.5f, rc.Y + 0.5f, rc.Width - 1, rc.Height - 1);
                     }
             }
+            var m0 = g.Transform; var me = m0.Elements;
+            g.Transform = new Matrix(me[0] * tu, me[1], me[2], me[3] * tu, me[4], me[5]);
             foreach (var c in cellsIn)
             {
                 var text = GetCellText(c.Row, c.Column);
@@ -151,6 +155,7 @@ namespace unvell.ReoGrid
                     g.DrawString(text, f, b, rc, sf);
                 }
             }
+            g.Transform = m0;
             for (int i = 0; i <= r.Rows; i++)
                 for (int j = 0; j <= r.Cols; j++)
                 {
@@ -281,24 +286,26 @@ namespace unvell.ReoGrid.Print
             var s = ws.PrintSettings; var m = s.Margins;
             var g = e.Graphics;
             var st = g.Save();
+            // Mono's printer surface takes text coordinates (not a transform's offsets, not lines) as points, not hundredths of an inch.
+            float u = !PrintDocument.PrintController.IsPreview && Type.GetType("Mono.Runtime") != null ? 0.72f : 1f;
             float k = s.PageScaling * 100f / 96f, left = m.Left * 100, top = m.Top * 100;
+            g.Transform = new Matrix(u, 0, 0, u, 0, 0);
             float aw = (s.PageWidth - m.Left - m.Right) * 100, ah = (s.PageHeight - m.Top - m.Bottom) * 100;
             if (s.ShowMargins && PrintDocument.PrintController.IsPreview)
                 using (var pen = new Pen(Color.LightGray) { DashStyle = DashStyle.Dash }) g.DrawRectangle(pen, left, top, aw, ah);
             var size = ws.PageSize(page);
             if (s.CenterHorizontally) left += Math.Max(0, (aw - size.Width * k) / 2);
             if (s.CenterVertically) top += Math.Max(0, (ah - size.Height * k) / 2);
-            g.TranslateTransform(left, top);
-            g.ScaleTransform(k, k);
-            ws.DrawPage(g, page, s.ShowGridLines);
-            g.Restore(st);
             if (!string.IsNullOrEmpty(s.oddFooter))
             {
                 var text = Regex.Replace(s.oddFooter.Replace("&P", no.ToString()).Replace("&N", count.ToString()), @"&\s*[LCR]", "").Trim();
-                using (var f = new Font("Arial", 9))
+                using (var f = new Font("Arial", 12.5f, GraphicsUnit.World))
                 using (var sf = new StringFormat { Alignment = StringAlignment.Center, LineAlignment = StringAlignment.Center })
-                    g.DrawString(text, f, Brushes.Black, new RectangleF(0, (s.PageHeight - m.Bottom) * 100, s.PageWidth * 100, m.Bottom * 100), sf);
+                    g.DrawString(text, f, Brushes.Black, new PointF(s.PageWidth * 50, (s.PageHeight - m.Bottom / 2) * 100), sf);
             }
+            g.Transform = new Matrix(k, 0, 0, k, left, top);
+            ws.DrawPage(g, page, s.ShowGridLines, u);
+            g.Restore(st);
             e.HasMorePages = ++index < pages.Count;
         }
 
