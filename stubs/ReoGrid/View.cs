@@ -146,7 +146,7 @@ namespace unvell.ReoGrid
         // Hooks for floating objects and header drop-downs: origin is where sheet pixel (0, 0) of the scrolled cell area lies.
         partial void PaintOverlays(System.Drawing.Graphics g, Worksheet ws, Point origin);
         partial void OnColumnHeaderMouseDown(Worksheet ws, int col, Rectangle headerRect, Point mouse, ref bool handled);
-        internal Rectangle ColumnHeaderRect(int col) { var l = Layout(); return new Rectangle(l.X(col), 0, l.ColLeft[col + 1] - l.ColLeft[col], l.HY); }
+        internal Rectangle ColumnHeaderRect(int col) { var l = Geo(); return new Rectangle(l.X(col), 0, l.ColLeft[col + 1] - l.ColLeft[col], l.HY); }
 
         partial void InitView()
         {
@@ -154,7 +154,7 @@ namespace unvell.ReoGrid
             Controls.Add(editor); Controls.Add(vbar); Controls.Add(hbar);
             editor.KeyDown += (s, e) =>
             {
-                if (e.KeyCode == Keys.Enter || e.KeyCode == Keys.Tab) { e.Handled = e.SuppressKeyPress = true; EndEdit(true); Move(e.KeyCode == Keys.Tab ? 0 : 1, e.KeyCode == Keys.Tab ? 1 : 0, false); Focus(); }
+                if (e.KeyCode == Keys.Enter || e.KeyCode == Keys.Tab) { e.Handled = e.SuppressKeyPress = true; EndEdit(true); MoveFocus(e.KeyCode == Keys.Tab ? 0 : 1, e.KeyCode == Keys.Tab ? 1 : 0, false); Focus(); }
                 else if (e.KeyCode == Keys.Escape) { e.Handled = e.SuppressKeyPress = true; EndEdit(false); Focus(); }
             };
             editor.KeyPress += (s, e) =>
@@ -170,7 +170,7 @@ namespace unvell.ReoGrid
         }
         partial void OnSettingsChanged() => Invalidate();
 
-        SheetLayout Layout() => new SheetLayout(current);
+        SheetLayout Geo() => new SheetLayout(current);
         Rectangle ViewArea => new Rectangle(0, 0, Width - (vbar.Visible ? vbar.Width : 0), Height - (SheetTabVisible ? TabH : 0) - (hbar.Visible ? hbar.Height : 0));
 
         void UpdateBars(SheetLayout l)
@@ -193,7 +193,7 @@ namespace unvell.ReoGrid
         void ScrollTo(int x, int y)
         {
             if (current == null) return;
-            var l = Layout();
+            var l = Geo();
             var v = ViewArea;
             x = Math.Max(0, Math.Min(x, l.ColLeft[l.ColLeft.Length - 1] - l.FrozenW - (v.Width - l.HX - l.FrozenW) + 1));
             y = Math.Max(0, Math.Min(y, l.RowTop[l.RowTop.Length - 1] - l.FrozenH - (v.Height - l.HY - l.FrozenH) + 1));
@@ -209,7 +209,7 @@ namespace unvell.ReoGrid
         internal void ScrollToCell(Worksheet ws, int row, int col)
         {
             if (ws != current || row < 0 || col < 0 || row >= ws.RowCount || col >= ws.ColumnCount) return;
-            var l = Layout();
+            var l = Geo();
             var v = ViewArea;
             int x = ws.ScrollX, y = ws.ScrollY;
             if (col >= l.FC)
@@ -228,7 +228,7 @@ namespace unvell.ReoGrid
         internal RangePosition VisibleRange(Worksheet ws)
         {
             if (ws != current || ws.RowCount == 0 || ws.ColumnCount == 0) return new RangePosition(0, 0, 1, 1);
-            var l = Layout();
+            var l = Geo();
             var v = ViewArea;
             int r0 = ws.FreezePos.Row > 0 ? 0 : l.FirstRow(v.Height), c0 = ws.FreezePos.Col > 0 ? 0 : l.FirstCol(v.Width);
             int r1 = l.LastRow(v.Height), c1 = l.LastCol(v.Width);
@@ -242,7 +242,7 @@ namespace unvell.ReoGrid
             if (current != null && current.RowCount > 0 && current.ColumnCount > 0)
             {
                 var ws = current;
-                var l = Layout();
+                var l = Geo();
                 UpdateBars(l);
                 var v = ViewArea;
                 bool grid = ws.HasSettings(WorksheetSettings.View_ShowGridLine);
@@ -351,7 +351,7 @@ namespace unvell.ReoGrid
             var cell = ws.GetCell(pos);
             if (cell != null && (cell.IsReadOnly || cell.body != null)) return false;
             ScrollToCell(ws, pos.Row, pos.Col);
-            var l = Layout();
+            var l = Geo();
             var m = ws.GetMerge(pos.Row, pos.Col) ?? new RangePosition(pos.Row, pos.Col, 1, 1);
             var rc = l.Rect(m.Row, m.Col, m.Rows, m.Cols);
             editPos = pos;
@@ -381,7 +381,7 @@ namespace unvell.ReoGrid
             DoAction(ws, new SetCellDataAction(editPos, a.NewData));
         }
 
-        void Move(int dr, int dc, bool extend)
+        void MoveFocus(int dr, int dc, bool extend)
         {
             var ws = current;
             var f = ws.FocusPos;
@@ -424,14 +424,14 @@ namespace unvell.ReoGrid
             e.Handled = true;
             switch (e.KeyCode)
             {
-                case Keys.Up: Move(-1, 0, sh); break;
-                case Keys.Down: Move(1, 0, sh); break;
-                case Keys.Left: Move(0, -1, sh); break;
-                case Keys.Right: Move(0, 1, sh); break;
-                case Keys.Enter: Move(sh ? -1 : 1, 0, false); break;
-                case Keys.Tab: Move(0, sh ? -1 : 1, false); break;
-                case Keys.PageDown: Move(Math.Max(1, VisibleRange(ws).Rows - 1), 0, sh); break;
-                case Keys.PageUp: Move(-Math.Max(1, VisibleRange(ws).Rows - 1), 0, sh); break;
+                case Keys.Up: MoveFocus(-1, 0, sh); break;
+                case Keys.Down: MoveFocus(1, 0, sh); break;
+                case Keys.Left: MoveFocus(0, -1, sh); break;
+                case Keys.Right: MoveFocus(0, 1, sh); break;
+                case Keys.Enter: MoveFocus(sh ? -1 : 1, 0, false); break;
+                case Keys.Tab: MoveFocus(0, sh ? -1 : 1, false); break;
+                case Keys.PageDown: MoveFocus(Math.Max(1, VisibleRange(ws).Rows - 1), 0, sh); break;
+                case Keys.PageUp: MoveFocus(-Math.Max(1, VisibleRange(ws).Rows - 1), 0, sh); break;
                 case Keys.F2: StartEdit(); break;
                 case Keys.Delete: if (!ro) DeleteSelection(ws); break;
                 case Keys.C when e.Control: ws.Copy(); break;
@@ -470,7 +470,7 @@ namespace unvell.ReoGrid
                 return Part.None;
             }
             if (current == null || !ViewArea.Contains(p)) return Part.None;
-            var l = Layout();
+            var l = Geo();
             row = l.RowAt(p.Y); col = l.ColAt(p.X);
             if (p.Y < l.HY) return p.X < l.HX ? Part.Lead : col < 0 ? Part.None : Part.ColHead;
             if (p.X < l.HX) return row < 0 ? Part.None : Part.RowHead;
@@ -502,7 +502,7 @@ namespace unvell.ReoGrid
                     if (right) LeadHeaderContextMenuStrip?.Show(this, e.Location);
                     break;
                 case Part.ColHead:
-                    var l = Layout();
+                    var l = Geo();
                     if (!right && (resizeCol = EdgeCol(l, e.X)) >= 0) { dragStart = e.X - ws.ColumnHeaders[resizeCol].width; break; }
                     bool done = false;
                     OnColumnHeaderMouseDown(ws, c, ColumnHeaderRect(c), e.Location, ref done);
@@ -517,7 +517,7 @@ namespace unvell.ReoGrid
                     if (right) ColumnHeaderContextMenuStrip?.Show(this, e.Location); else dragging = true;
                     break;
                 case Part.RowHead:
-                    var lr = Layout();
+                    var lr = Geo();
                     if (!right && (resizeRow = EdgeRow(lr, e.Y)) >= 0) { dragStart = e.Y - ws.RowHeaders[resizeRow].height; break; }
                     var rs = ws.SelectionRange;
                     if (!right || r < rs.Row || r > rs.EndRow || rs.Cols < ws.ColumnCount)
@@ -551,7 +551,7 @@ namespace unvell.ReoGrid
             var part = HitTest(e.Location, out int r, out int c);
             if (e.Button == MouseButtons.None)
             {
-                var l = Layout();
+                var l = Geo();
                 Cursor = part == Part.ColHead && EdgeCol(l, e.X) >= 0 ? Cursors.VSplit : part == Part.RowHead && EdgeRow(l, e.Y) >= 0 ? Cursors.HSplit : Cursors.Default;
                 return;
             }
@@ -584,8 +584,8 @@ namespace unvell.ReoGrid
             base.OnMouseDoubleClick(e);
             var part = HitTest(e.Location, out int r, out int c);
             if (part == Part.Cell && e.Button == MouseButtons.Left && current.GetCell(r, c)?.body == null) StartEdit();
-            else if (part == Part.ColHead) { int ec = EdgeCol(Layout(), e.X); if (ec >= 0) current.AutoFitColumnWidth(ec, true); }
-            else if (part == Part.RowHead) { int er = EdgeRow(Layout(), e.Y); if (er >= 0) current.AutoFitRowHeight(er, true); }
+            else if (part == Part.ColHead) { int ec = EdgeCol(Geo(), e.X); if (ec >= 0) current.AutoFitColumnWidth(ec, true); }
+            else if (part == Part.RowHead) { int er = EdgeRow(Geo(), e.Y); if (er >= 0) current.AutoFitRowHeight(er, true); }
         }
 
         protected override void OnMouseWheel(MouseEventArgs e)
