@@ -21,7 +21,7 @@ Public Class sfBackGroundWork
 
         ' The lambda's oBW is the array element, not the field. Calling again while either
         ' worker is still busy makes RunWorkerAsync throw.
-        System.Threading.Tasks.Parallel.ForEach(Of Object)(vec, Sub(oBW)
+        Array.ForEach(Of Object)(vec, Sub(oBW)
 
                                                                     oBW.RunWorkerAsync()
 

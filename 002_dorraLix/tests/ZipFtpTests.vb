@@ -35,12 +35,14 @@ Public Class ZipFtpServer
     Public Sub Dispose() Implements IDisposable.Dispose
         oProc.Kill()
         oProc.WaitForExit()
+        Directory.Delete(cRoot, True)
     End Sub
 End Class
 
 <Collection("zip")>
 Public Class ZipFtpTests
     Implements IClassFixture(Of ZipFtpServer)
+    Implements IDisposable
     Private ReadOnly oSrv As ZipFtpServer
     Private ReadOnly oZip As New sfZip
     Private ReadOnly cDir As String = Path.Combine(Path.GetTempPath(), "zipftp" & Guid.NewGuid().ToString("N"))
@@ -51,6 +53,10 @@ Public Class ZipFtpTests
         Directory.CreateDirectory(cDir)
         Call New Random(7).NextBytes(aData)
         File.WriteAllBytes(Path.Combine(cDir, "a.bin"), aData)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(cDir, True)
     End Sub
 
     Private Function Has(ByVal cFile As String) As Boolean

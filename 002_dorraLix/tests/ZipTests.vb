@@ -3,21 +3,21 @@ Imports System.Threading
 Imports Ionic.Zip
 
 ''' <summary>Plays the host's UI thread: installed as this thread's context, it runs what is
-''' posted to it while WaitFor pumps; closes the message boxes shown meanwhile, keeping their texts.</summary>
+''' posted to it while WaitFor pumps; closes the message boxes shown meanwhile (each once), keeping their texts.</summary>
 Friend Class ZipBoxes
     Inherits SynchronizationContext
     Implements IDisposable
     Public ReadOnly Texts As New Concurrent.ConcurrentQueue(Of String)
     Private ReadOnly oPosted As New Concurrent.ConcurrentQueue(Of Action)
     Private bStop As Boolean
+    Private Shared ReadOnly oSeen As New HashSet(Of Form)
 
     Sub New()
         SetSynchronizationContext(Me)
-        Dim oSeen As New HashSet(Of Form)
         Dim oThread As New Thread(Sub()
                                       Do Until bStop
                                           For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                              If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible AndAlso oSeen.Add(f) Then
+                                              If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible AndAlso Seen(f) Then
                                                   Texts.Enqueue(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
                                                   f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
                                               End If
@@ -28,6 +28,12 @@ Friend Class ZipBoxes
         oThread.IsBackground = True
         oThread.Start()
     End Sub
+
+    Private Shared Function Seen(ByVal f As Form) As Boolean
+        SyncLock oSeen
+            Return oSeen.Add(f)
+        End SyncLock
+    End Function
 
     Public Overrides Sub Post(ByVal d As SendOrPostCallback, ByVal state As Object)
         oPosted.Enqueue(Sub() d(state))
@@ -55,6 +61,7 @@ End Class
 
 <Collection("zip")>
 Public Class ZipTests
+    Implements IDisposable
     Private ReadOnly oZip As New sfZip
     Private ReadOnly cDir As String = Path.Combine(oZip.TempDirWin, "ziptest" & Guid.NewGuid().ToString("N"))
     Private ReadOnly cData As String = Path.Combine(cDir, "data")
@@ -63,6 +70,10 @@ Public Class ZipTests
         Directory.CreateDirectory(Path.Combine(cData, "sub"))
         File.WriteAllText(Path.Combine(cData, "sub", "a.txt"), "alpha")
         File.WriteAllText(Path.Combine(cData, "q?.txt"), "quest")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(cDir, True)
     End Sub
 
     Private Function Names(ByVal cZip As String) As String()
@@ -102,7 +113,7 @@ Public Class ZipTests
         End Using
         oZip.Read(cZip)
         oZip.Extract(Path.Combine(cDir, "out"))
-        Assert.True(File.Exists(Path.Combine(cDir, "out", "ok.txt")))
+        Assert.Equal({Path.Combine(cDir, "out", "ok.txt")}, Directory.GetFiles(Path.Combine(cDir, "out")))
         Assert.False(File.Exists(Path.Combine(cDir, "x.txt")))
     End Sub
 
