@@ -18,6 +18,7 @@ namespace unvell.ReoGrid
             {
                 formula = string.IsNullOrWhiteSpace(value) ? null : value.Trim().TrimStart('=');
                 if (formula == null) return;
+                Worksheet.hasFormulas = true;
                 Worksheet.Evaluate(this, new HashSet<Cell>(), new HashSet<Cell>());
                 Worksheet.Recalculate();
                 Worksheet.Invalidate();
@@ -28,6 +29,7 @@ namespace unvell.ReoGrid
     public partial class Worksheet
     {
         bool recalculating, rowsHooked;
+        internal bool hasFormulas;
 
         // Data set by hand replaces a formula; text starting with "=" becomes one.
         partial void OnCellDataChanged(Cell cell)
@@ -35,12 +37,13 @@ namespace unvell.ReoGrid
             if (recalculating) return;
             if (cell.data is string s && s.Length > 1 && s[0] == '=') { cell.Formula = s; return; }
             if (cell.formula != null && !ReferenceEquals(cell.data, cell.formulaValue)) cell.formula = null;
+            hasFormulas |= cell.formula != null;
             Recalculate();
         }
 
         internal void Recalculate()
         {
-            if (recalculating || !HasSettings(WorksheetSettings.Formula_AutoUpdateReferenceCell)) return;
+            if (recalculating || !hasFormulas || !HasSettings(WorksheetSettings.Formula_AutoUpdateReferenceCell)) return;
             if (!rowsHooked) { rowsHooked = true; RowsHeightChanged += (s, e) => Recalculate(); }
             var done = new HashSet<Cell>();
             foreach (var c in cells.Values.Where(c => c.formula != null).ToList()) Evaluate(c, done, new HashSet<Cell>());
