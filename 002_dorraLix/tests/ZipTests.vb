@@ -127,8 +127,11 @@ Public Class ZipTests
             oZip.AddDir(cData)
             oZip.Save(cZip, oHost.Handle.ToInt32())
             Assert.Null(oZip.oZip)
-            Assert.True(Application.OpenForms.OfType(Of dlgProgressZip).Any())
+            Dim dlg = Application.OpenForms.OfType(Of dlgProgressZip).Single()
+            Dim nValue = 0
+            AddHandler dlg.FormClosing, Sub() nValue = dlg.Controls.OfType(Of ProgressBar).Single().Value
             Assert.True(oBoxes.WaitFor(Function() Not Application.OpenForms.OfType(Of dlgProgressZip).Any()))
+            Assert.Equal(100, nValue)
             Assert.Empty(oBoxes.Texts)
         End Using
         Assert.Equal({"DATA/Q?.TXT", "DATA/SUB/A.TXT"}, Names(cZip))
