@@ -416,7 +416,7 @@ Partial Public Class dorraLix
     End Function
 
     Sub BackgroundWorker_DoWork(sender As Object, e As DoWorkEventArgs) Handles backgroundWorker1.DoWork
-        Dim oWS As Cell = e.Argument
+        Dim nHwnd As Integer = e.Argument
         System.Threading.Tasks.Parallel.For(0, 1, Sub(i)
                                                        PrintPreview2()
                                                    End Sub)
