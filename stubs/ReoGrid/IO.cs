@@ -3,6 +3,7 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
+using System.Text.RegularExpressions;
 using ClosedXML.Excel;
 using unvell.ReoGrid.DataFormat;
 using unvell.ReoGrid.Print;
@@ -211,10 +212,10 @@ namespace unvell.ReoGrid
         {
             var f = nf.Format ?? "";
             if (string.IsNullOrEmpty(f)) f = new[] { "", "0", "0.00", "#,##0", "#,##0.00" }.ElementAtOrDefault(nf.NumberFormatId) ?? (nf.NumberFormatId == 49 ? "@" : "");
-            var sec = f.Split(';');
+            var sec = Regex.Replace(f, @"\[[^\]]*\]|\\|""", "").Split(';');
             if (f == "@") cell.DataFormat = CellDataFormatFlag.Text;
-            else if (nf.NumberFormatId >= 14 && nf.NumberFormatId <= 22 || System.Text.RegularExpressions.Regex.IsMatch(sec[0], "^[dmyhs./: -]+$")) cell.DataFormat = CellDataFormatFlag.DateTime;
-            else if (System.Text.RegularExpressions.Regex.IsMatch(sec[0], @"^[#,0]*0(\.0+)?$"))
+            else if (nf.NumberFormatId >= 14 && nf.NumberFormatId <= 22 || Regex.IsMatch(sec[0], "^[dmyhs./: -]+$", RegexOptions.IgnoreCase)) cell.DataFormat = CellDataFormatFlag.DateTime;
+            else if (Regex.IsMatch(sec[0], @"^[#,0]*0(\.0+)?$"))
             {
                 cell.DataFormat = CellDataFormatFlag.Number;
                 cell.DataFormatArgs = new NumberDataFormatter.NumberFormatArgs
