@@ -191,7 +191,6 @@ namespace unvell.ReoGrid.Print
     {
         internal readonly SortedSet<int> all = new SortedSet<int>(), user = new SortedSet<int>();
         public void Add(int index) { user.Add(index); all.Add(index); }
-        public int Count => all.Count;
         public IEnumerator<int> GetEnumerator() => all.GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => all.GetEnumerator();
     }
