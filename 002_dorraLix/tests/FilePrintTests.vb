@@ -66,12 +66,12 @@ Public Class FilePrintTests
         Throw New TimeoutException("no PDF in " & cDir)
     End Function
 
-    ' Runs oShow; once a form of type T is open, a timer calls oCheck with it and closes it.
+    ' Runs oShow; once a dialog of type T is open, a timer calls oCheck with it and closes it.
     Private Shared Sub ShowChecked(Of T As Form)(ByVal oShow As Action, ByVal oCheck As Action(Of T))
         Dim oError As Exception = Nothing, bChecked = False
         Dim oTimer As New Timer With {.Interval = 200}
         AddHandler oTimer.Tick, Sub()
-                                    Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                    Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Modal)
                                     If f Is Nothing Then Return
                                     oTimer.Stop()
                                     Try
@@ -88,6 +88,18 @@ Public Class FilePrintTests
         oTimer.Dispose()
         If oError IsNot Nothing Then Throw oError
         Assert.True(bChecked)
+    End Sub
+
+    ' Types the file name into a file dialog and presses its Save or Open button.
+    Private Shared Sub ChooseFile(ByVal f As Form, ByVal cFile As String)
+        Dim aAll As New List(Of Control)
+        Dim oAdd As Action(Of Control) = Sub(c)
+                                             aAll.Add(c)
+                                             For Each x As Control In c.Controls : oAdd(x) : Next
+                                         End Sub
+        oAdd(f)
+        aAll.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = cFile
+        aAll.OfType(Of Button)().First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
     End Sub
 
     Private Shared Function PreviewPages(ByVal oDoc As Printing.PrintDocument) As Integer
@@ -150,6 +162,18 @@ Public Class FilePrintTests
         Assert.Equal("A5", oPs.PaperName)
         Assert.Equal({1, 1, 3}, {oPs.fitToPage, oPs.fitToWidth, oPs.fitToHeight})
         Assert.Equal("Page &P", oPs.oddFooter)
+    End Sub
+
+    <Fact>
+    Public Sub Job11_ToolbarSaveAndLoadGoThroughFileDialogs()
+        oGrid.ShowGridProp = True
+        Dim oButton = Function(cName As String) oGrid.Controls.OfType(Of ToolStrip)().Select(Function(s) s.Items(cName)).First(Function(i) i IsNot Nothing)
+        oGrid.SetCellText(1, 1, "toolbar")
+        ShowChecked(Of Form)(Sub() oButton("saveToolStripButton").PerformClick(), Sub(f) ChooseFile(f, cTemp))
+        Assert.True(File.Exists(cTemp))
+        oGrid.SetCellText(1, 1, "changed")
+        ShowChecked(Of Form)(Sub() oButton("loadToolStripButton").PerformClick(), Sub(f) ChooseFile(f, cTemp))
+        Assert.Equal("toolbar", oGrid.GetCellText(1, 1))
     End Sub
 
     <Fact>
