@@ -90,14 +90,19 @@ Public Class FilePrintTests
         Assert.True(bChecked)
     End Sub
 
-    ' Types the file name into a file dialog and presses its Save or Open button.
-    Private Shared Sub ChooseFile(ByVal f As Form, ByVal cFile As String)
+    Private Shared Function AllControls(ByVal f As Form) As List(Of Control)
         Dim aAll As New List(Of Control)
         Dim oAdd As Action(Of Control) = Sub(c)
                                              aAll.Add(c)
                                              For Each x As Control In c.Controls : oAdd(x) : Next
                                          End Sub
         oAdd(f)
+        Return aAll
+    End Function
+
+    ' Types the file name into a file dialog and presses its Save or Open button.
+    Private Shared Sub ChooseFile(ByVal f As Form, ByVal cFile As String)
+        Dim aAll = AllControls(f)
         aAll.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = cFile
         aAll.OfType(Of Button)().First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
     End Sub
@@ -217,6 +222,30 @@ Public Class FilePrintTests
         Assert.Equal(2, r.Pages)
         Assert.Contains("Top page", r.Text)
         Assert.Contains("Bottom page", r.Text)
+    End Sub
+
+    <Fact>
+    Public Sub ToolbarPrintPrintsThePagesOrTheSelectionChosenInTheDialog()
+        FillTwoPages("range")
+        oGrid.ShowGridProp = True
+        Dim oButton = oGrid.Controls.OfType(Of ToolStrip)().Select(Function(s) s.Items("printToolStripButton")).First(Function(i) i IsNot Nothing)
+        Dim oChoose = Function(cRange As String, cFrom As String) Sub(f As Form)
+                                                                      Dim aAll = AllControls(f)
+                                                                      aAll.OfType(Of RadioButton)().First(Function(b) b.Text.Replace("&", "") = cRange).Checked = True
+                                                                      Dim aBoxes = aAll.OfType(Of TextBox)().Where(Function(t) t.Parent.Text = "Print range").ToList()
+                                                                      If cFrom IsNot Nothing Then aBoxes(0).Text = cFrom : aBoxes(1).Text = cFrom
+                                                                      aAll.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                                                                  End Sub
+        Dim r = PrintedPdf(Sub() ShowChecked(Of Form)(Sub() oButton.PerformClick(), oChoose("Pages", "2")))
+        Assert.Equal(1, r.Pages)
+        Assert.Contains("Bottom range", r.Text)
+        Assert.DoesNotContain("Top range", r.Text)
+
+        oGrid.SetSelection(1, 1, 2, 1)
+        r = PrintedPdf(Sub() ShowChecked(Of Form)(Sub() oButton.PerformClick(), oChoose("Selection", Nothing)))
+        Assert.Equal(1, r.Pages)
+        Assert.Contains("Top range", r.Text)
+        Assert.DoesNotContain("Bottom range", r.Text)
     End Sub
 
     <Fact>
