@@ -320,7 +320,7 @@ Partial Public Class dorraLix
         Next
         ' The printable range is recorded before any Selection print replaces it, and it is
         ' written back at the end.
-        PrintRng = New RangePosition(0, 0, CurWS.MaxContentRow, CurWS.MaxContentCol)
+        PrintRng = New RangePosition(0, 0, CurWS.MaxContentRow + 1, CurWS.MaxContentCol + 1)
         AutoFitPage(bAllWS)
         If bAllWS Then
             Dim psx As PrintSession = ReoGridControl.CreatePrintSession()

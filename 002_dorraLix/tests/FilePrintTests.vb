@@ -222,6 +222,8 @@ Public Class FilePrintTests
         Assert.Equal(2, r.Pages)
         Assert.Contains("Top page", r.Text)
         Assert.Contains("Bottom page", r.Text)
+        ' The printable range written back after the print still holds the last row.
+        Assert.Equal(80, Ws.PrintableRange.Rows)
     End Sub
 
     <Fact>
