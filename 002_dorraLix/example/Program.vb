@@ -32,6 +32,18 @@ Module Program
         oGrid.SetFont("", 0, 1, 1, 1, 1, 2)
         oGrid.SetPattern(&HCCFFFF, 1, 1, 1, 2)
         oGrid.SetBorder(1, 1, 1, 1, 1, 1, 2, 2)
+        oGrid.Formula(3, 2) = "round(B2*3, 0)"
+
+        ' A check box, an image button, an image cell and a floating picture, from a small picture file.
+        Dim cPng = IO.Path.Combine(IO.Path.GetTempPath(), "dorraLixExample.png")
+        Using oBmp As New System.Drawing.Bitmap(24, 24)
+            System.Drawing.Graphics.FromImage(oBmp).Clear(System.Drawing.Color.SteelBlue)
+            oBmp.Save(cPng)
+        End Using
+        oGrid.SetCellCheckBox(4, 2, "check")
+        oGrid.SetCellImageButton(5, 2, cPng, "button")
+        oGrid.SetCellTypeImage(6, 2, cPng, 1)
+        oGrid.SetImage(cPng, 8, 2, 3, 2)
 
         Dim oForm As New Form With {.Text = "dorraLix example", .Width = 1200, .Height = 800}
         oForm.Controls.Add(oGrid)
